@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' Shared reader and log state. fileName is relative to the current directory.
 ''' </summary>
-Module Module1
+Partial Module Module1
 
     ' Variables for specifying the file pathe to be operated.
     Public fileName As String = "My Documents\BS2260.txt"
@@ -70,6 +70,9 @@ Module Module1
     Public bSelect() As Byte
     Public bRead() As Byte
     Public bRAid(1) As Byte
+    ''' <summary>
+    ''' The bound is inclusive, so this holds 8 bytes, indexes 0 to 7.
+    ''' </summary>
     Public bRCardSno(7) As Byte
     Public RData As String
 
