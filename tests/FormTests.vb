@@ -1,9 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Drives the form 出席データ読込 as a person would: shown, with its buttons clicked, against an
-''' empty log. A timer on the test's thread closes each message box the form opens and keeps its
-''' text.
+''' Drives the form 出席データ読込 as a person would: shown, with its buttons clicked, against a
+''' fresh card reader and an empty log. A timer on the test's thread closes each message box the
+''' form opens and keeps its text.
 ''' </summary>
 Public Class FormTests
     Implements IDisposable
@@ -16,6 +16,7 @@ Public Class FormTests
     Private WithEvents closer As New Timer With {.Interval = 50}
 
     Public Sub New()
+        CardReader.Reader = New CardReader()
         rfidcnt = 0
         rfiddatasv = ""
         File.Delete(LogPath)
@@ -99,12 +100,45 @@ Public Class FormTests
     End Sub
 
     <Fact>
-    Public Sub EndStopsTheTimerAndClosesTheForm()
+    Public Sub EndStopsTheTimerClosesThePortAndTheForm()
+        desk.SerialPort1.Open()
+        desk.SerialPort1.RtsEnable = True
         desk.Timer1.Enabled = True
         desk.Bend.PerformClick()
         Assert.False(desk.Timer1.Enabled)
+        Assert.False(desk.SerialPort1.RtsEnable)
+        Assert.False(desk.SerialPort1.IsOpen)
         Assert.Equal({"お疲れ様。終了します"}, messages)
         Assert.True(desk.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub StartFailsAt38400ThenConfiguresTheReaderAt9600()
+        desk.Bstart.PerformClick()
+        Assert.StartsWith("RW_Polingエラー", desk.resvdata1.Text)
+        Assert.Equal("9600に変更", desk.resvdata2.Text)
+        Assert.False(desk.Timer1.Enabled)
+
+        desk.Bstart.PerformClick()
+        Assert.Equal("38400に変更", desk.resvdata3.Text)
+        Assert.Equal(38400, desk.SerialPort1.BaudRate)
+        Assert.True(desk.Timer1.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub CardHeldToTheReaderIsLoggedOnce()
+        desk.Bstart.PerformClick()
+        desk.Bstart.PerformClick()
+        CardReader.Reader.Hold("XXAB123456CDEFGH")
+        Dim giveUp As Date = Now.AddSeconds(10)
+        Do While Records().Length = 0 AndAlso Now < giveUp
+            Application.DoEvents()
+        Loop
+        Assert.Single(Records())
+        Assert.Equal("AB123456CD", desk.resvdata4.Text)
+
+        desk.ctimer()
+        Assert.Single(Records())
     End Sub
 
 End Class
