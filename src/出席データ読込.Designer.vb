@@ -41,6 +41,7 @@ Partial Class 出席データ読込
         Me.Button1 = New System.Windows.Forms.Button
         Me.fkamoku = New System.Windows.Forms.ComboBox
         Me.Label3 = New System.Windows.Forms.Label
+        Me.bdatacl = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'resvdata1
@@ -177,6 +178,14 @@ Partial Class 出席データ読込
         Me.Label3.Size = New System.Drawing.Size(36, 22)
         Me.Label3.Text = "科目"
         '
+        'bdatacl
+        '
+        Me.bdatacl.Location = New System.Drawing.Point(102, 242)
+        Me.bdatacl.Name = "bdatacl"
+        Me.bdatacl.Size = New System.Drawing.Size(47, 23)
+        Me.bdatacl.TabIndex = 37
+        Me.bdatacl.Text = "クリア"
+        '
         '出席データ読込
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
@@ -185,6 +194,7 @@ Partial Class 出席データ読込
         Me.AutoValidate = System.Windows.Forms.AutoValidate.Disable
         Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.ControlBox = False
+        Me.Controls.Add(Me.bdatacl)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.fkamoku)
         Me.Controls.Add(Me.Button1)
@@ -226,5 +236,6 @@ Partial Class 出席データ読込
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents fkamoku As System.Windows.Forms.ComboBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents bdatacl As System.Windows.Forms.Button
 
 End Class

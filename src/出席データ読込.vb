@@ -263,7 +263,7 @@ L0:
 
     End Sub
 
-    Private Sub bdatacl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub bdatacl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bdatacl.Click
         Dim fstrm As FileStream
         Dim tbl() As Byte
         ' Truncate empties the log and throws if the file does not exist.
@@ -541,9 +541,9 @@ L20:
                         skchr = sk(0)
                     End If
                     ' The record holds a yyyyMMddHHmmss timestamp, the subject code, a literal ''
-                    ' field and Gno.Text. The added vbLf plus WriteLine's own line ending end each
-                    ' record with LF then CRLF.
-                    sw.WriteLine(Now.ToString("yyyyMMddHHmmss") & "," & skchr & "," & "''" & "," & Gno.Text & vbLf)
+                    ' field and the card's number, characters 3 to 12 of RData. The added vbLf plus
+                    ' WriteLine's own line ending end each record with LF then CRLF.
+                    sw.WriteLine(Now.ToString("yyyyMMddHHmmss") & "," & skchr & "," & "''" & "," & Mid(RData, 3, 10) & vbLf)
                     sw.Close()
                 End Using
             Catch ex As Exception

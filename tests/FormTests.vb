@@ -100,6 +100,17 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub ClearEmptiesTheLog()
+        For Each number As String In {"AB123456", "CD654321"}
+            desk.Gno.Text = number
+            desk.Button1.PerformClick()
+        Next
+        Assert.Equal(2, Records().Length)
+        desk.bdatacl.PerformClick()
+        Assert.Equal("", File.ReadAllText(LogPath))
+    End Sub
+
+    <Fact>
     Public Sub EndStopsTheTimerClosesThePortAndTheForm()
         desk.SerialPort1.Open()
         desk.SerialPort1.RtsEnable = True
@@ -134,7 +145,7 @@ Public Class FormTests
         Do While Records().Length = 0 AndAlso Now < giveUp
             Application.DoEvents()
         Loop
-        Assert.Single(Records())
+        Assert.Matches("^\d{14},0,'',AB123456CD$", Records().Single())
         Assert.Equal("AB123456CD", desk.resvdata4.Text)
 
         desk.ctimer()
