@@ -12,7 +12,7 @@ Public Class CardReader
     ''' <summary>
     ''' 9600 until the reader takes the settings command, then 38400.
     ''' </summary>
-    Public BaudRate As Integer = 9600
+    Private BaudRate As Integer = 9600
     Private rfOn As Boolean
     Private issued As Integer
     Private ReadOnly field As New Collections.Generic.Queue(Of Card)
