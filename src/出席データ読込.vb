@@ -54,7 +54,7 @@ Public Class 出席データ読込
     Private Sub SerialPort1_DataReceived(ByVal sender As System.Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived
         Dim receivedData As Byte
         Dim mydelegate As New DataDelegate(AddressOf PrintData)
-        ' Rjyokyo is 1 while bytes are being drained and 9 once the buffer is empty. cReceve_kaku
+        ' Rjyokyo is 1 while bytes are being drained and 9 once the reply is whole. cReceve_kaku
         ' treats 9 as the reply having arrived.
         Rjyokyo = 1
         If Not SerialPort1.IsOpen Then Return
@@ -74,10 +74,15 @@ Public Class 出席データ読込
                 If Not SerialPort1.RtsEnable Then
                     Exit While
                 End If
-                Invoke(mydelegate, ("received error " & bReceivedData))
+                BeginInvoke(mydelegate, ("received error " & bReceivedData))
             End Try
         End While
-        Rjyokyo = 9
+        ' A reply may come in several events. It is whole once it holds its four header bytes, the
+        ' data length that bytes 3 and 4 give, and the checksum.
+        Dim seg() As String = Split(bReceivedData, ",")
+        If seg.Length > 4 AndAlso seg.Length > 5 + Val(seg(3)) * 256 + Val(seg(4)) Then
+            Rjyokyo = 9
+        End If
 
     End Sub
     ''' <summary>
@@ -138,8 +143,8 @@ Public Class 出席データ読込
         Invoke(mydelegate, ("9600に変更"))
         Exit Sub
 
-' Retries without limit until it gets "1620"/"00". A "1620" reply with any other status retries
-' without showing an error. When the loop ends, control falls straight into Lset_start.
+' Any reply but "1620"/"00" shows the error and the start button again, so the next click tries
+' anew. On success control falls straight into Lset_start.
 Lrf_on:
         While True
             Rjyokyo = 0
@@ -149,15 +154,15 @@ Lrf_on:
                     If RStatus = "00" Then
                         Exit While
                     End If
-                    Continue While
                 End If
             End If
             Invoke(mydelegate, ("RF_ONエラー " & bReceivedData & " " & Rjyokyo))
             Bstart.Visible = True
             Bend.Visible = True
+            Exit Sub
         End While
 
-' Also retries without limit; the UI thread stays here until the reader accepts the settings.
+' Likewise the settings must be answered "1617"/"00".
 Lset_start:
         While True
             Rjyokyo = 0
@@ -172,6 +177,7 @@ Lset_start:
             Invoke(mydelegate, ("CHG_SETINGエラー " & bReceivedData & " " & Rjyokyo))
             Bstart.Visible = True
             Bend.Visible = True
+            Exit Sub
         End While
 
         Invoke(mydelegate, ("38400に変更"))
@@ -234,31 +240,34 @@ L0:
         ' FileStreamオブジェクトを渡し、StreamReaderオブジェクトを生成する
         Dim sr As New StreamReader(fstrm, encoding)
         Dim seg() As String
-        If pint = 99999 Then
+        Try
+            If pint = 99999 Then
 
 
-            seg = sr.ReadLine().Split(","c)
+                seg = sr.ReadLine().Split(","c)
 
-            Dim over_atory As Boolean = False
-            While Not over_atory
+                Dim over_atory As Boolean = False
+                While Not over_atory
 
-                ' End of file is detected by the exception that Split raises on the Nothing
-                ' returned by ReadLine.
-                Try
-                    seg = sr.ReadLine().Split(","c)
-                    MessageBox.Show(seg(0))
-                Catch ex As Exception
-                    over_atory = True
-                End Try
-            End While
-        Else
-            ' The seek happens before any read, so the reader starts at pint. pint must point at
-            ' the start of a line.
-            fstrm.Position = pint
-            seg = sr.ReadLine().Split(","c)
-            MessageBox.Show(seg(0))
-        End If
-        fstrm.Close()
+                    ' End of file is detected by the exception that Split raises on the Nothing
+                    ' returned by ReadLine.
+                    Try
+                        seg = sr.ReadLine().Split(","c)
+                        MessageBox.Show(seg(0))
+                    Catch ex As Exception
+                        over_atory = True
+                    End Try
+                End While
+            Else
+                ' The seek happens before any read, so the reader starts at pint. pint must point at
+                ' the start of a line.
+                fstrm.Position = pint
+                seg = sr.ReadLine().Split(","c)
+                MessageBox.Show(seg(0))
+            End If
+        Finally
+            fstrm.Close()
+        End Try
 
 
     End Sub
@@ -266,8 +275,8 @@ L0:
     Private Sub bdatacl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bdatacl.Click
         Dim fstrm As FileStream
         Dim tbl() As Byte
-        ' Truncate empties the log and throws if the file does not exist.
-        fstrm = New FileStream(fileName, FileMode.Truncate, FileAccess.Write)
+        ' Create empties the log, or makes an empty one where there is none yet.
+        fstrm = New FileStream(fileName, FileMode.Create, FileAccess.Write)
         ReDim tbl(1)
         fstrm.Write(tbl, 0, 0)
         fstrm.Close()
@@ -449,8 +458,8 @@ L0:
     End Sub
     ''' <summary>
     ''' Loops through request, anticollision, select and read, then appends a record. It returns
-    ''' only through Exit While: on status "1280", a failed select or read, an empty RData, or a
-    ''' file error. It always returns False.
+    ''' only through Exit While: on any request reply but "1632" with "00" or "12814" (a timeout
+    ''' too), a failed select or read, an empty RData, or a file error. It always returns False.
     ''' </summary>
     Public Function ctimer()
         Dim ret As Object
@@ -466,14 +475,14 @@ L0:
                         ' new card phase 2
                         GoTo L20
                     ElseIf RStatus = "12814" Then ' new card
-
+                        GoTo L10
                     ElseIf RStatus = "1280" Then ' error
                         Exit While
                     End If
                 End If
             End If
-            ' Any other request reply, including a timeout, restarts with a new request.
-            GoTo L10
+            ' Any other request reply, including a timeout, ends this poll; Timer1 starts the next.
+            Exit While
 L20:
             TextBox1.BackColor = Color.Yellow
             Rjyokyo = 0
@@ -547,6 +556,7 @@ L20:
                     sw.Close()
                 End Using
             Catch ex As Exception
+                Invoke(mydelegate, ("データ書込みエラー"))
                 Exit While
             End Try
 
@@ -763,10 +773,10 @@ L10:
     Public Function cReceve_kaku()
         Dim ret As Object
         ret = False
-        Dim gttime As String = Now.Hour * 60 * 60 + Now.Minute * 60 + Now.Second
-        gttime = gttime + 1
+        Dim gttime As Date = Now
+        gttime = gttime.AddTicks(-(gttime.Ticks Mod TimeSpan.TicksPerSecond)).AddSeconds(2)
         Do
-        Loop Until Rjyokyo = 9 Or CDbl(gttime) < (Now.Hour * 60 * 60 + Now.Minute * 60 + Now.Second)
+        Loop Until Rjyokyo = 9 Or gttime <= Now
 
         RRespons = ""
         RStatus = ""

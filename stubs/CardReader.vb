@@ -1,7 +1,8 @@
 ' Stand-in for the RFID card reader on COM1, a device that can't be had here. It answers the
 ' frames the form sends, computing every reply: 0, command, two length bytes, data, XOR in; 0x10,
-' command, two length bytes, two status bytes, payload, XOR out. Each line typed on the program's
-' standard input is one card held to it; a test calls Hold.
+' command, two length bytes, two status bytes, payload, XOR out; either length counts the bytes
+' between it and the XOR. Each line typed on the program's standard input is one card held to it; a
+' test calls Hold.
 Public Class CardReader
 
     ''' <summary>
@@ -97,7 +98,7 @@ Public Class CardReader
     End Function
 
     Private Shared Function Reply(ByVal command As Byte, ByVal status1 As Byte, ByVal status2 As Byte, ByVal ParamArray payload As Byte()) As Byte()
-        Dim bytes As New Collections.Generic.List(Of Byte) From {&H10, command, CByte(payload.Length \ 256), CByte(payload.Length Mod 256), status1, status2}
+        Dim bytes As New Collections.Generic.List(Of Byte) From {&H10, command, CByte((payload.Length + 2) \ 256), CByte((payload.Length + 2) Mod 256), status1, status2}
         bytes.AddRange(payload)
         bytes.Add(Checksum(bytes.ToArray(), bytes.Count))
         Return bytes.ToArray()

@@ -1,8 +1,8 @@
 ' Stand-in for System.IO.Ports.SerialPort, compiled in when the program is not built on Windows.
 ' Mono's SerialPort never raises DataReceived and its Open fails on a pseudo-terminal, so no reader
 ' can be put behind it. This one has only what the form calls: Open joins it to the card reader
-' stand-in (CardReader.vb), Write hands each frame to the reader, and the reply comes back through
-' DataReceived on another thread.
+' stand-in (CardReader.vb), Write hands each frame to the reader, and the reply comes back byte by
+' byte through DataReceived on another thread.
 Namespace Global.System.IO.Ports
 
     Public Class SerialPort
@@ -15,6 +15,7 @@ Namespace Global.System.IO.Ports
         Public Property RtsEnable As Boolean
         Private reader As hf60test.CardReader
         Private ReadOnly received As New Collections.Generic.Queue(Of Byte)
+        Private ReadOnly line As New Object
 
         Public Sub New(ByVal container As ComponentModel.IContainer)
             container.Add(Me)
@@ -55,12 +56,23 @@ Namespace Global.System.IO.Ports
             Array.Copy(buffer, offset, frame, 0, count)
             Dim reply As Byte() = reader.Answer(frame, BaudRate)
             If reply Is Nothing Then Return
-            SyncLock received
+            Threading.ThreadPool.QueueUserWorkItem(Sub(state) Deliver(reply))
+        End Sub
+
+        ''' <summary>
+        ''' The reply comes in a byte at a time, as over the line, each byte with its own
+        ''' DataReceived; one reply's events follow another's, never mixing with them.
+        ''' </summary>
+        Private Sub Deliver(ByVal reply As Byte())
+            SyncLock line
                 For Each b As Byte In reply
-                    received.Enqueue(b)
+                    SyncLock received
+                        received.Enqueue(b)
+                    End SyncLock
+                    RaiseEvent DataReceived(Me, Nothing)
+                    Threading.Thread.Sleep(1)
                 Next
             End SyncLock
-            Threading.ThreadPool.QueueUserWorkItem(Sub(state) RaiseEvent DataReceived(Me, Nothing))
         End Sub
 
     End Class

@@ -101,6 +101,9 @@ Public Class FormTests
 
     <Fact>
     Public Sub ClearEmptiesTheLog()
+        desk.bdatacl.PerformClick()
+        Assert.Equal("", File.ReadAllText(LogPath))
+
         For Each number As String In {"AB123456", "CD654321"}
             desk.Gno.Text = number
             desk.Button1.PerformClick()
@@ -150,6 +153,18 @@ Public Class FormTests
 
         desk.ctimer()
         Assert.Single(Records())
+    End Sub
+
+    <Fact>
+    Public Sub PollGivesWayWhenTheReaderStopsAnswering()
+        desk.Bstart.PerformClick()
+        desk.Bstart.PerformClick()
+        ' The reader answers no request at the port's new rate until, 10 s on, the rate is put back.
+        desk.SerialPort1.BaudRate = 9600
+        Dim putBack As New Threading.Timer(Sub(state) desk.SerialPort1.BaudRate = 38400, Nothing, 10000, Threading.Timeout.Infinite)
+        Dim started As Date = Now
+        desk.ctimer()
+        Assert.True(Now < started.AddSeconds(5))
     End Sub
 
 End Class
