@@ -15,20 +15,20 @@ Public Class ReaderRuleTests
 
     <Fact>
     Public Sub StatusParsesEachReply()
-        bReceivedData = "R,16,16,0,0,0,32,32"
+        bReceivedData = "R,16,16,0,2,0,32,34"
         desk.cStatus()
         Assert.Equal("1616", RRespons)
         Assert.Equal("032", RStatus)
 
-        bReceivedData = "R,16,33,0,8,0,0,1,2,3,4,5,6,7,8,41"
+        bReceivedData = "R,16,33,0,10,0,0,1,2,3,4,5,6,7,8,51"
         desk.cStatus()
         Assert.Equal(New Byte() {1, 2, 3, 4, 5, 6, 7, 8}, bRCardSno)
 
-        bReceivedData = "R,16,34,0,2,0,0,7,9,60"
+        bReceivedData = "R,16,34,0,4,0,0,7,9,56"
         desk.cStatus()
         Assert.Equal(New Byte() {7, 9}, bRAid)
 
-        bReceivedData = "R,16,52,0,16,0,0," & String.Join(",", "XXAB123456CDEFGH".Select(Function(c) AscW(c))) & ",0"
+        bReceivedData = "R,16,52,0,18,0,0," & String.Join(",", "XXAB123456CDEFGH".Select(Function(c) AscW(c))) & ",57"
         desk.cStatus()
         Assert.Equal("1652", RRespons)
         Assert.Equal("XXAB123456CDEFGH", RData)
