@@ -246,8 +246,8 @@ L0:
 
                 seg = sr.ReadLine().Split(","c)
 
-                Dim over_atory As Boolean = False
-                While Not over_atory
+                Dim endOfFile As Boolean = False
+                While Not endOfFile
 
                     ' End of file is detected by the exception that Split raises on the Nothing
                     ' returned by ReadLine.
@@ -255,7 +255,7 @@ L0:
                         seg = sr.ReadLine().Split(","c)
                         MessageBox.Show(seg(0))
                     Catch ex As Exception
-                        over_atory = True
+                        endOfFile = True
                     End Try
                 End While
             Else
