@@ -92,7 +92,6 @@ Public Class 出席データ読込
     ''' click tries at that rate.
     ''' </summary>
     Private Sub Bstart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Bstart.Click
-        Dim ex As Exception
         Dim mydelegate As New DataDelegate(AddressOf PrintData)
 
         Try
@@ -107,7 +106,7 @@ Public Class 出席データ読込
             SerialPort1.PortName = "COM1"
             SerialPort1.Open()
 
-        Catch ex
+        Catch ex As Exception
 
             MessageBox.Show("オープンエラー")
             TextBox1.BackColor = Color.Red
@@ -274,11 +273,8 @@ L0:
 
     Private Sub bdatacl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bdatacl.Click
         Dim fstrm As FileStream
-        Dim tbl() As Byte
         ' Create empties the log, or makes an empty one where there is none yet.
         fstrm = New FileStream(fileName, FileMode.Create, FileAccess.Write)
-        ReDim tbl(1)
-        fstrm.Write(tbl, 0, 0)
         fstrm.Close()
     End Sub
     ''' <summary>
@@ -313,7 +309,6 @@ L0:
         End Try
     End Sub
     Private Sub cAnticollision()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
         bReceivedData = "R"
         Try
 
@@ -360,8 +355,6 @@ L0:
         End Try
     End Sub
     Private Sub cCard_Status()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
-
         cSendData_set("00300000", 4)
 
         bReceivedData = "R"
@@ -389,7 +382,6 @@ L0:
         End Try
     End Sub
     Private Sub cHalt()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
         ' Length 12 needs 24 hex digits. 8 + 12 are fixed here, so RAidsv must hold exactly 4.
         cSendData_set("00270008" & RAidsv & "000000000000", 12)
 
@@ -407,7 +399,6 @@ L0:
 
     End Sub
     Private Sub cWrite()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
         ' Length 20 needs 40 hex digits. 8 + 28 are fixed here, so RAid must hold exactly 4.
         cSendData_set("00250010" & RAid & "0000004C48495051525354550000", 20)
 
@@ -424,7 +415,6 @@ L0:
 
     End Sub
     Private Sub cWrite1()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
         cSendData_set("00250010" & RAid & "0000004D56574849505158590000", 20)
 
         bReceivedData = "R"
@@ -440,7 +430,6 @@ L0:
 
     End Sub
     Private Sub cChg_Seting()
-        Dim mydelegate As New DataDelegate(AddressOf PrintData)
         cSendData_set("001100080006010000000000", 12)
 
         bReceivedData = "R"
@@ -536,10 +525,9 @@ L20:
                 Exit While
             End If
             Try
-                Dim sw As New StreamWriter(fileName, True)
                 Dim sk() As String
                 Dim skchr As String
-                Using sw
+                Using sw As New StreamWriter(fileName, True)
                     ' The subject code is the text before the first "-" in fkamoku, or "0" when
                     ' nothing is chosen; for example, "12-Math" gives "12".
                     sk = Split(fkamoku.Text, "-")
@@ -598,8 +586,6 @@ L10:
         '			'///////////////////////////////////////////////////
         cSendData_set("003400080000001200020000", 12)
         bRead = Sendbyte
-        Dim fname As String
-        fname = String.Empty
         ' The path is relative to the current directory and is read in the system default code
         ' page. Each line becomes one subject choice.
         Using sr As System.IO.StreamReader = New System.IO.StreamReader("My Documents\kamoku.txt", System.Text.Encoding.Default)
