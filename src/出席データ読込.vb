@@ -451,8 +451,6 @@ L0:
     ''' too), a failed select or read, an empty RData, or a file error. It always returns False.
     ''' </summary>
     Public Function ctimer()
-        Dim ret As Object
-        ret = False
         timer1sw = 0
         Dim mydelegate As New DataDelegate(AddressOf PrintData)
         While True
@@ -558,7 +556,7 @@ L10:
         End While
         timer1sw = 1
 
-        Return ret
+        Return False
     End Function
 
 
@@ -639,8 +637,6 @@ L10:
     ''' sendlen hex digits.
     ''' </summary>
     Public Function cSendData_set(ByVal senddata, ByVal sendlen)
-        Dim ret As Object
-        ret = False
         ReDim Sendbyte(sendlen)
         Sendstr = ""
         Dim psum As Integer
@@ -654,14 +650,12 @@ L10:
         Next
         ' After the loop, i equals sendlen, which is the last slot.
         Sendbyte(i) = psum
-        Return ret
+        Return False
     End Function
     Public Function cSendData_set_select()
-        Dim ret As Object
         ReDim Sendbyte(12)
         Dim psum As Integer
         Dim i As Integer
-        ret = False
         ' Both names now refer to one array, so the serial at offsets 4 to 11 and the checksum at
         ' 12 change bSelect itself.
         Sendbyte = bSelect
@@ -672,11 +666,9 @@ L10:
             psum = psum Xor bSelect(i)
         Next
         Sendbyte(i) = psum
-        Return ret
+        Return False
     End Function
     Public Function cSendData_set_read()
-        Dim ret As Object
-        ret = False
         Dim psum As Integer
         Dim i As Integer
         ReDim Sendbyte(12)
@@ -690,19 +682,17 @@ L10:
             psum = psum Xor bRead(i)
         Next
         bRead(i) = psum
-        Return ret
+        Return False
     End Function
     ''' <summary>
     ''' Parses "R,b1,b2,..." from DataReceived. RRespons joins the decimal text of bytes 1 and 2,
     ''' and RStatus joins bytes 5 and 6; for example, "R,16,16,0,0,0,32" gives "1616" and "032".
     ''' </summary>
     Public Function cStatus()
-        Dim ret As Object
         Dim buf(50) As String
         Dim colmax As Integer
         Dim i As Integer
 
-        ret = False
         If Mid(bReceivedData, 1, 1) = "R" Then
 
             buf = Split(bReceivedData, ",")
@@ -749,7 +739,7 @@ L10:
             End If
         End If
 
-        Return ret
+        Return False
     End Function
     ''' <summary>
     ''' Waits for Rjyokyo 9 or for the clock to pass the start second plus one; for example, a wait
@@ -757,8 +747,6 @@ L10:
     ''' Rjyokyo is set to 9 either way.
     ''' </summary>
     Public Function cReceve_kaku()
-        Dim ret As Object
-        ret = False
         Dim gttime As Date = Now
         gttime = gttime.AddTicks(-(gttime.Ticks Mod TimeSpan.TicksPerSecond)).AddSeconds(2)
         Do
@@ -771,7 +759,7 @@ L10:
         End If
         Rjyokyo = 9
 
-        Return ret
+        Return False
     End Function
 
 
